@@ -21,9 +21,7 @@ Public Class RuleTests
     <Fact>
     Sub TypeAhead_DropsUnmatchedCharacterAndArrowsMove()
         Setup({"09:00", "13:30", "18:45"})
-        Using l As New frmListofValues
-            l.Show()
-            l.AddListOfValuesForm("sp_helpdb", "dbID", "Name", "", "Name", True, False, True)
+        Using l As frmListofValues = DatabasePicker()
             l.txtSearch.Text = "Sx"
             Assert.Equal("S", l.txtSearch.Text)
             Assert.Equal("Sales", l.lstItems.Text)
@@ -37,21 +35,25 @@ Public Class RuleTests
     <Fact>
     Sub ListOfValues_EscapeLeavesNothingAndDoubleClickPicks()
         Setup({"09:00", "13:30", "18:45"})
-        Using l As New frmListofValues
-            l.Show()
-            l.AddListOfValuesForm("sp_helpdb", "dbID", "Name", "", "Name", True, False, True)
+        Using l As frmListofValues = DatabasePicker()
             l.lstItems.SelectedIndex = 2
             Raise(l.lstItems, "OnMouseDoubleClick", New MouseEventArgs(MouseButtons.Left, 2, 0, 0, 0))
             Assert.Equal("Stock", Connection.ListOfValueItem)
             Assert.Equal(3, Connection.ListOfValueItemID)
         End Using
-        Using l As New frmListofValues
-            l.Show()
-            l.AddListOfValuesForm("sp_helpdb", "dbID", "Name", "", "Name", True, False, True)
+        Using l As frmListofValues = DatabasePicker()
             l.txtSearch.Text = "m"
             Raise(l, "OnKeyDown", New KeyEventArgs(Keys.Escape))
             Assert.Equal("", Connection.ListOfValueItem)
             Assert.Equal(0, Connection.ListOfValueItemID)
         End Using
     End Sub
+
+    ''' <summary>The "Selection" dialog as ChangeTime fills it: the server's databases from sp_helpdb.</summary>
+    Private Shared Function DatabasePicker() As frmListofValues
+        Dim l As New frmListofValues
+        l.Show()
+        l.AddListOfValuesForm("sp_helpdb", "dbID", "Name", "", "Name", True, False, True)
+        Return l
+    End Function
 End Class

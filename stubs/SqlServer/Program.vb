@@ -78,7 +78,6 @@ Public Class Session
                     Case &H10 : If Not Login(message) Then Exit Do
                     Case &H1 : Batch(message)
                     Case &H3 : Rpc(message)
-                    Case &H6 : Done(&HFD, &H20, 0, 0)
                 End Select
                 Flush()
             Loop
@@ -212,22 +211,7 @@ Public Class Session
         pos += 1
         Select Case type
             Case &HE7, &HEF
-                Dim maxLength As Integer = BitConverter.ToUInt16(message, pos)
                 pos += 2 + 5
-                If maxLength = &HFFFF Then
-                    Dim total As ULong = BitConverter.ToUInt64(message, pos)
-                    pos += 8
-                    If total = ULong.MaxValue Then Return Nothing
-                    Dim text As New StringBuilder
-                    Do
-                        Dim chunk As Integer = BitConverter.ToInt32(message, pos)
-                        pos += 4
-                        If chunk = 0 Then Exit Do
-                        text.Append(Encoding.Unicode.GetString(message, pos, chunk))
-                        pos += chunk
-                    Loop
-                    Return text.ToString()
-                End If
                 Dim length As Integer = BitConverter.ToUInt16(message, pos)
                 pos += 2
                 If length = &HFFFF Then Return Nothing
