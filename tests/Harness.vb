@@ -9,12 +9,12 @@ Module Harness
     Public ReadOnly DataFolder As String = Environment.GetEnvironmentVariable("STANDIN_DATA")
     Private UserDatabasesMade As Boolean
 
-    ''' <summary>Makes the user databases Sales and Stock once, points the program's Connection at the server and sets master's BackupTime and DBList.</summary>
+    ''' <summary>
+    ''' Makes the user databases Sales and Stock once, points the program's Connection at the server
+    ''' and sets master's BackupTime and DBList.
+    ''' </summary>
     Public Sub Setup(times As String(), ParamArray databases As String())
         If Not UserDatabasesMade Then
-            For Each name In {"Sales", "Stock"}
-                File.Delete(Path.Combine(DataFolder, name & ".db"))
-            Next
             Sqlite(Path.Combine(DataFolder, "Sales.db"), "create table Orders (Id integer, Item text); insert into Orders values (1, 'pen'), (2, 'ink');")
             Sqlite(Path.Combine(DataFolder, "Stock.db"), "create table Items (Name text); insert into Items values ('bolt');")
             UserDatabasesMade = True
