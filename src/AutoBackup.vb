@@ -11,8 +11,6 @@ Public Class AutoBackup
 
     Private Sub AutoBackup_Load(sender As Object, e As EventArgs) Handles MyBase.Load
         Try
-            Timer1.Enabled = True
-            Timer2.Enabled = True
             lblStartTime.Text = "App Start Time  : " & Format(Date.Now, "HH:mm:ss")
             If System.IO.File.Exists(Application.StartupPath & "\" & "Elririo.txt") Then
                 Using TxtFile As New System.IO.StreamReader(Application.StartupPath & "\" & "Elririo.txt")
@@ -32,9 +30,13 @@ Public Class AutoBackup
             Call Grid_Standered_Setting(Me, Grd, Connection.GridRowStyleColor.Funky)
             GetBackupTime()
             Call ShowDataBase()
+            ' The timers start only once the times and list are loaded; Timer1_Tick parses the
+            ' labels.
+            Timer1.Enabled = True
+            Timer2.Enabled = True
             Application.DoEvents()
         Catch ex As Exception
-
+            MsgBox(ex.Message)
         End Try
 
     End Sub

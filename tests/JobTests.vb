@@ -13,6 +13,19 @@ Public Class JobTests
             Assert.Equal({"09:00", "13:30", "18:45"}, {f.lblFirstTime, f.lblSecondTime, f.lblThirdTime}.Select(Function(l) CDate(l.Text).ToString("HH:mm")))
             Assert.Equal({"1 Sales", "2 Stock"}, f.Grd.Rows.Cast(Of DataGridViewRow).Select(Function(r) r.Cells(0).Value & " " & r.Cells(1).Value))
         End Using
+        ' A master without BackupTime: the error shows and the timers stay off.
+        Run("Alter table BackupTime rename to BackupTimeOld")
+        Try
+            Dim message As String = ""
+            WhenShown(Sub() message = CloseMessageBox())
+            Using f As New AutoBackup
+                f.Show()
+                Assert.Contains("BackupTime", message)
+                Assert.False(f.Timer1.Enabled)
+            End Using
+        Finally
+            Run("Alter table BackupTimeOld rename to BackupTime")
+        End Try
     End Sub
 
     <Fact>
