@@ -3,6 +3,9 @@ Public Class AutoBackup
     Dim FirstTime As Date
     Dim SecondTime As Date
     Dim ThirdTime As Date
+    ' When Timer1 last looked for a due slot; it starts a minute back, so a slot in the start
+    ' minute still runs.
+    Dim LastCheck As Date = Date.Now.AddMinutes(-1)
     Private Enum Cols
         sno
         DBName
@@ -102,23 +105,40 @@ Public Class AutoBackup
     End Sub
 
     Private Sub Timer1_Tick(sender As Object, e As EventArgs) Handles Timer1.Tick
-        ' Timer1 ticks every 60 seconds, so a slot matches at minute precision. Only one slot runs
-        ' per tick, so if two slots share a minute, only the earlier branch fires.
-        If Format(Date.Now, "HH:mm") = Format(CDate(lblFirstTime.Text), "HH:mm") Then
+        ' Timer1 ticks every 60 seconds; a slot runs on the first tick at or after its minute, so a
+        ' late tick still runs it. Only one slot runs per tick, so if two slots share a minute, only
+        ' the earlier branch fires.
+        Dim vNow As Date = Date.Now
+        If IsDue(lblFirstTime, vNow) Then
             StartBackup(Format(CDate(lblFirstTime.Text), "HH:mm"))
             lblFirstTime.BackColor = Color.Green
-        ElseIf Format(Date.Now, "HH:mm") = Format(CDate(lblSecondTime.Text), "HH:mm") Then
+        ElseIf IsDue(lblSecondTime, vNow) Then
             StartBackup(Format(CDate(lblSecondTime.Text), "HH:mm"))
             lblSecondTime.BackColor = Color.Green
-        ElseIf Format(Date.Now, "HH:mm") = Format(CDate(lblThirdTime.Text), "HH:mm") Then
+        ElseIf IsDue(lblThirdTime, vNow) Then
             StartBackup(Format(CDate(lblThirdTime.Text), "HH:mm"))
             lblThirdTime.BackColor = Color.Green
-            ' The third slot ends the run: the timer stops and the form closes. Slots already past
-            ' at start time are not run.
+            ' The third slot ends the run: the timer stops and the form closes. Slots whose minute
+            ' had passed at start time are not run.
             Timer1.Enabled = False
             Me.Close()
+        Else
+            LastCheck = vNow
         End If
     End Sub
+    ''' <summary>
+    ''' A slot is due when its minute today falls after the last check and not after vNow. The
+    ''' check then goes on from that minute, so a second slot missed by the same delay runs on the
+    ''' next tick, and a slot sharing the minute does not.
+    ''' </summary>
+    Private Function IsDue(vSlot As Label, vNow As Date) As Boolean
+        Dim vAt As Date = vNow.Date.Add(CDate(vSlot.Text).TimeOfDay)
+        If LastCheck < vAt And vAt <= vNow Then
+            LastCheck = vAt
+            Return True
+        End If
+        Return False
+    End Function
 
     Private Sub lblChangeSetup_LinkClicked(sender As Object, e As LinkLabelLinkClickedEventArgs) Handles lblChangeSetup.LinkClicked
         Dim F As ChangeTime = My.Forms.ChangeTime

@@ -46,6 +46,18 @@ Public Class JobTests
             Assert.StartsWith("Sales-" & Now.ToString("dd-MM-yyyy-HH"), Path.GetFileName(copy))
             Assert.Equal("1|pen" & vbLf & "2|ink", Sqlite(copy, "select * from Orders order by Id"))
         End Using
+        ' A tick held up past the slot's minute, as by a long backup, still runs it.
+        Dim start As Date = Now
+        Setup({start.ToString("HH:mm"), start.AddHours(1).ToString("HH:mm"), start.AddHours(2).ToString("HH:mm")}, "Sales")
+        Using f As New AutoBackup
+            f.Show()
+            f.Timer1.Interval = 1000
+            Dim turn As Date = start.Date.AddMinutes(Int(start.TimeOfDay.TotalMinutes) + 1)
+            Do While Now < turn
+                Threading.Thread.Sleep(100)
+            Loop
+            Pump(Function() f.lblFirstTime.BackColor = Color.Green)
+        End Using
     End Sub
 
     <Fact>
