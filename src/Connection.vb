@@ -61,6 +61,7 @@ Module Connection
 
 L0:
 
+        CloseConnection()
         MsgBox(Err.Description, vbCritical, Err.Number)
     End Sub
     ''' <summary>
@@ -77,6 +78,7 @@ L0:
 
 L0:
 
+        CloseConnection()
         MsgBox(Err.Description, vbCritical, Err.Number)
     End Sub
     ''' <summary>

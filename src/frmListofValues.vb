@@ -13,7 +13,7 @@ Public Class frmListofValues
             ListOfValueItem = ""
             ListOfValueItemID = 0
             Me.Close()
-        ElseIf e.KeyCode = Keys.Enter And shouldmove = True Then
+        ElseIf e.KeyCode = Keys.Enter And shouldmove = True And lstItems.SelectedIndex >= 0 Then
             Dim result As DataRowView = lstItems.Items.Item(lstItems.SelectedIndex)
             Dim row As DataRow = result.Row
             Dim protextboxValue As String = row.Item(lstItems.DisplayMember).ToString
