@@ -19,8 +19,7 @@ Public Class AutoBackup
                 Using TxtFile As New System.IO.StreamReader(Application.StartupPath & "\" & "Elririo.txt")
                     ' Only the first line is used. If the file is missing, SERVER_NAME keeps
                     ' whatever it already held.
-                    Dim vName As String = TxtFile.ReadLine()
-                    SERVER_NAME = vName
+                    SERVER_NAME = TxtFile.ReadLine()
                 End Using
             End If
             SERVER_SQL_USER_NAME = "SA"
@@ -46,8 +45,7 @@ Public Class AutoBackup
     Private Sub GetBackupTime()
         Call openConnection()
         Dim sql As String = "Select * from BackupTime"
-        Dim Ds As New DataSet
-        Ds = Return_DataSet(sql)
+        Dim Ds As DataSet = Return_DataSet(sql)
         ' Only the first row is read. On an empty table the three times keep their previous
         ' values.
         If Ds.Tables(0).Rows.Count > 0 Then
@@ -64,8 +62,7 @@ Public Class AutoBackup
     Private Sub ShowDataBase()
         openConnection()
         Dim sql As String = "Select * from DBList"
-        Dim Ds As New DataSet
-        Ds = Return_DataSet(sql)
+        Dim Ds As DataSet = Return_DataSet(sql)
         ' The grid is rebuilt on every reload, with serial numbers starting at 1.
         Grd.Rows.Clear()
         For i As Integer = 0 To Ds.Tables(0).Rows.Count - 1

@@ -13,7 +13,6 @@ Public Class ChangeTime
         Dim ds As DataSet
         Dim sqlTxt As String
         sqlTxt = "Select * from BackupTime"
-        ds = New DataSet
         ds = Connection.Return_DataSet(sqlTxt)
         ' Only the first row is read. An empty table leaves the pickers at their current values.
         If ds.Tables(0).Rows.Count > 0 Then
@@ -28,7 +27,6 @@ Public Class ChangeTime
         Dim ds As DataSet
         Dim sqlTxt As String
         sqlTxt = "Select * from DBList"
-        ds = New DataSet
         ds = Connection.Return_DataSet(sqlTxt)
         grd.Rows.Clear()
         For i = 0 To ds.Tables(0).Rows.Count - 1

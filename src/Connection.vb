@@ -86,7 +86,6 @@ L0:
     ''' </summary>
     Public Function Return_DataSet(sql As String) As DataSet
         Dim ds As New DataSet
-        ds = New DataSet
         Dim da As New SqlClient.SqlDataAdapter(sql, conn)
         da.Fill(ds)
         Return ds
@@ -96,7 +95,6 @@ L0:
     ''' </summary>
     Public Function Return_DataSet(cmd As SqlCommand) As DataSet
         Dim ds As New DataSet
-        ds = New DataSet
         Dim da As New SqlClient.SqlDataAdapter(cmd)
         da.Fill(ds)
         Return ds

@@ -49,8 +49,7 @@ err_keydown:
         Else
             sql = TableName
         End If
-        Dim dsDataSet As New DataSet()
-        dsDataSet = Return_DataSet(sql)
+        Dim dsDataSet As DataSet = Return_DataSet(sql)
         lstItems.DataSource = dsDataSet.Tables(0)
         If ItemData <> "" Then lstItems.ValueMember = ItemData
         ' With vMultiPleField, ItemName may be an expression and is shown through the ItemName
@@ -86,7 +85,6 @@ err_keydown:
         ' Blank or whitespace-only text keeps the current selection.
         If Trim(txtSearch.Text) = "" Then Return
         Dim strCount As Integer = 1
-        Dim regSource As String = ""
         Dim protextboxValue As String = ""
         Dim proValue As String = ""
         Dim i As Integer
@@ -96,12 +94,11 @@ err_keydown:
             Dim row As DataRow = result.Row
             protextboxValue = row.Item(lstItems.DisplayMember).ToString
             If lstItems.ValueMember <> "" Then proValue = row.Item(lstItems.ValueMember).ToString
-            regSource = protextboxValue
             ' Skips entries shorter than the typed text so Substring stays in range.
-            If regSource.Length >= txtSearch.TextLength Then
+            If protextboxValue.Length >= txtSearch.TextLength Then
                 ' Case-insensitive prefix match. The first matching row wins, so the query order
                 ' decides which entry is picked.
-                If UCase(regSource.Substring(0, txtSearch.TextLength)) = UCase(txtSearch.Text) Then
+                If UCase(protextboxValue.Substring(0, txtSearch.TextLength)) = UCase(txtSearch.Text) Then
                     ListOfValueItem = ""
                     ListOfValueItemID = 0
                     lstItems.DrawMode = DrawMode.Normal
