@@ -76,7 +76,7 @@ Public Class AutoBackup
     Private Sub StartBackup(vLasTime As String)
         Dim DTFrom As Date = Now
         Dim CmdString As String = ""
-        Dim vStartupPath As String = ""
+        Dim vBackupFolder As String = ""
         ' The stamp runs from day to hundredths of a second, so repeated runs write new files
         ' rather than reusing a name.
         Dim ByDate As String = DTFrom.ToString("dd-MM-yyyy-HH-mm-ss-ff")
@@ -84,16 +84,16 @@ Public Class AutoBackup
             Dim vDBNAme As String = Grd.Item(Cols.DBName, i).Value
             ' Each database gets its own folder under BACKUP beside the executable, created on
             ' first use.
-            vStartupPath = Application.StartupPath & "\BACKUP\" & vDBNAme
-            If (Not System.IO.Directory.Exists(vStartupPath)) Then
-                System.IO.Directory.CreateDirectory(vStartupPath)
+            vBackupFolder = Application.StartupPath & "\BACKUP\" & vDBNAme
+            If (Not System.IO.Directory.Exists(vBackupFolder)) Then
+                System.IO.Directory.CreateDirectory(vBackupFolder)
             End If
-            If vStartupPath <> "" Then
+            If vBackupFolder <> "" Then
                 Grd.Item(Cols.Progress, i).Value = "Starting Backup..."
                 Application.DoEvents()
                 ' Doubling ] keeps the name inside its brackets, so a]b becomes [a]]b]. Doubling '
                 ' keeps the path inside the quoted literal.
-                CmdString = "BACKUP DATABASE [" & Replace(vDBNAme, "]", "]]") & "] TO DISK = '" & Replace(vStartupPath & "\" & vDBNAme & "-" & ByDate, "'", "''") & "'"
+                CmdString = "BACKUP DATABASE [" & Replace(vDBNAme, "]", "]]") & "] TO DISK = '" & Replace(vBackupFolder & "\" & vDBNAme & "-" & ByDate, "'", "''") & "'"
                 Execute(CmdString)
                 Grd.Item(Cols.Progress, i).Value = "Backup Complete at " & vLasTime
                 Application.DoEvents()

@@ -119,25 +119,25 @@ L0:
                         Optional vColumnStyle As FontStyle = Drawing.FontStyle.Regular, Optional isPictureColumn As Boolean = False, Optional vImage As Image = Nothing)
 
         If vCheckBox = True Then
-            Dim NewTextBoxColumn As New DataGridViewCheckBoxColumn()
-            NewTextBoxColumn.Width = vcolWidth
-            NewTextBoxColumn.ReadOnly = vReadOnly
-            NewTextBoxColumn.SortMode = vSortMode
-            NewTextBoxColumn.HeaderText = vColHadder
-            NewTextBoxColumn.Name = vColName
-            vgrd.Columns.Add(NewTextBoxColumn)
+            Dim NewCheckBoxColumn As New DataGridViewCheckBoxColumn()
+            NewCheckBoxColumn.Width = vcolWidth
+            NewCheckBoxColumn.ReadOnly = vReadOnly
+            NewCheckBoxColumn.SortMode = vSortMode
+            NewCheckBoxColumn.HeaderText = vColHadder
+            NewCheckBoxColumn.Name = vColName
+            vgrd.Columns.Add(NewCheckBoxColumn)
 
         Else
             If isPictureColumn Then
-                Dim NewTextBoxColumn As New DataGridViewImageColumn()
-                NewTextBoxColumn.Width = vcolWidth
-                NewTextBoxColumn.ReadOnly = vReadOnly
-                NewTextBoxColumn.SortMode = vSortMode
-                NewTextBoxColumn.HeaderText = vColHadder
-                NewTextBoxColumn.Name = vColName
-                NewTextBoxColumn.Image = vImage
-                NewTextBoxColumn.DefaultCellStyle.SelectionBackColor = Color.White
-                vgrd.Columns.Add(NewTextBoxColumn)
+                Dim NewImageColumn As New DataGridViewImageColumn()
+                NewImageColumn.Width = vcolWidth
+                NewImageColumn.ReadOnly = vReadOnly
+                NewImageColumn.SortMode = vSortMode
+                NewImageColumn.HeaderText = vColHadder
+                NewImageColumn.Name = vColName
+                NewImageColumn.Image = vImage
+                NewImageColumn.DefaultCellStyle.SelectionBackColor = Color.White
+                vgrd.Columns.Add(NewImageColumn)
             Else
                 ' vColName must be unique in the grid, because the settings below find the column
                 ' by name.
