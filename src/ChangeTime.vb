@@ -71,7 +71,7 @@ Public Class ChangeTime
             Dim xList As frmListofValues
             If e.KeyCode = Keys.Delete Then
                 grd.Rows.RemoveAt(grd.CurrentRow.Index)
-            ElseIf e.Control And e.KeyCode.ToString = "S" Or e.Control And e.KeyCode.ToString = "P" Or e.Control And e.KeyCode.ToString = "D" Or e.Control And e.KeyCode.ToString = "N" Or e.KeyCode = Keys.Enter Or e.KeyCode = Keys.Left Or e.KeyCode = Keys.Right Or e.KeyCode = Keys.Up Or e.KeyCode = Keys.Down Or e.KeyCode = Keys.Escape Or e.KeyCode = Keys.ControlKey Or e.KeyCode = Keys.Tab Or e.KeyCode = Keys.ShiftKey Or e.KeyCode = Keys.Down Or e.KeyCode = Keys.Home Then
+            ElseIf e.Control And e.KeyCode = Keys.S Or e.Control And e.KeyCode = Keys.P Or e.Control And e.KeyCode = Keys.D Or e.Control And e.KeyCode = Keys.N Or e.KeyCode = Keys.Enter Or e.KeyCode = Keys.Left Or e.KeyCode = Keys.Right Or e.KeyCode = Keys.Up Or e.KeyCode = Keys.Down Or e.KeyCode = Keys.Escape Or e.KeyCode = Keys.ControlKey Or e.KeyCode = Keys.Tab Or e.KeyCode = Keys.ShiftKey Or e.KeyCode = Keys.Home Then
 
             ElseIf grd.CurrentCell.ColumnIndex = 0 Then
                 ' Reached only for keys not in the list above. The key name becomes the search
